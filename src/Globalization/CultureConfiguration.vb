@@ -50,7 +50,9 @@ Namespace Globalization
                 objFormatInfo.AbbreviatedDayNames = g_Culture.AbbreviatedDayList
                 objFormatInfo.DayNames = g_Culture.DayList
                 objFormatInfo.AbbreviatedMonthNames = g_Culture.AbbreviatedMonthList
+                objFormatInfo.AbbreviatedMonthGenitiveNames = g_Culture.AbbreviatedMonthList
                 objFormatInfo.MonthNames = g_Culture.MonthList
+                objFormatInfo.MonthGenitiveNames = g_Culture.MonthList
                 objFormatInfo.ShortDatePattern = g_Culture.DatePattern
                 objFormatInfo.ShortTimePattern = g_Culture.Short12TimePattern
                 objFormatInfo.DateSeparator = g_Culture.DateSeparator
@@ -87,8 +89,7 @@ Namespace Globalization
                     objCulture.NumberFormat.CurrencyGroupSeparator = g_Culture.GroupSeparator
                     Return String.Format(objCulture, "{0:C}", p_decNumber)
                 Case enuCultureNumberFormat.DecimalNumber
-                    ' N2 fixes two decimals whatever p_bitDecimalDigits says.
-                    Return String.Format(objCulture, "{0:N2}", p_decNumber)
+                    Return String.Format(objCulture, "{0:N}", p_decNumber)
                 Case enuCultureNumberFormat.Float
                     ' "F" without a precision uses NumberDecimalDigits, so p_bitDecimalDigits
                     ' applies and no grouping is done. For example, 1234.5 with 3 digits gives
@@ -106,6 +107,7 @@ Namespace Globalization
             objCultureInfo.DateTimeFormat.DateSeparator = g_Culture.DateSeparator
             objCultureInfo.DateTimeFormat.DayNames = g_Culture.DayList
             objCultureInfo.DateTimeFormat.MonthNames = g_Culture.MonthList
+            objCultureInfo.DateTimeFormat.MonthGenitiveNames = g_Culture.MonthList
 
             ' Three cases use "D", which reads LongDatePattern. They differ only in which pattern
             ' is loaded into it first.
@@ -113,6 +115,7 @@ Namespace Globalization
                 Case enuCultureDateFormat.AbbreviatedDate
                     objCultureInfo.DateTimeFormat.AbbreviatedDayNames = g_Culture.AbbreviatedDayList
                     objCultureInfo.DateTimeFormat.AbbreviatedMonthNames = g_Culture.AbbreviatedMonthList
+                    objCultureInfo.DateTimeFormat.AbbreviatedMonthGenitiveNames = g_Culture.AbbreviatedMonthList
                     objCultureInfo.DateTimeFormat.LongDatePattern = g_Culture.AbbreviatedDatePattern
                     Return String.Format(objCultureInfo, "{0:D}", p_datDate)
                 Case enuCultureDateFormat.LongDate
@@ -124,6 +127,7 @@ Namespace Globalization
                 Case enuCultureDateFormat.FullDateTime
                     objCultureInfo.DateTimeFormat.AbbreviatedDayNames = g_Culture.AbbreviatedDayList
                     objCultureInfo.DateTimeFormat.AbbreviatedMonthNames = g_Culture.AbbreviatedMonthList
+                    objCultureInfo.DateTimeFormat.AbbreviatedMonthGenitiveNames = g_Culture.AbbreviatedMonthList
                     ' The full pattern carries a time part, so this "D" output includes hours and
                     ' AM/PM.
                     objCultureInfo.DateTimeFormat.LongDatePattern = g_Culture.FullDatePattern

@@ -15,7 +15,7 @@ Namespace Globalization
             g_strDatePattern = "MM/dd/yyyy"
             g_strLongDatePattern = "dddd, MMMM dd, yyyy"
             g_strAbbreviatedDatePattern = "ddd, MMM dd, yyyy"
-            g_strFullDatePattern = "dd/MM/yyyy hh:mm tt"
+            g_strFullDatePattern = "MM/dd/yyyy hh:mm tt"
             g_strLongTimePattern = "hh:mm:ss tt"
             g_strShort12TimePattern = "hh:mm tt"
             g_strShort24TimePattern = "HH:mm"
