@@ -13,6 +13,18 @@ Public Class GlobalizationTests
     End Sub
 
     <Fact>
+    Public Sub ACultureReadsTheXmlThatCommonWritesForIt()
+        CultureConfiguration.CurrentCulture = New Culture(SytaTra.Helper.Utils.Common.funGet_XMLString(New Bolivia()))
+        Assert.Equal("Jueves 05 de Marzo de 2026", CultureConfiguration.funGet_Date(g_datSample, enuCultureDateFormat.LongDate))
+        Assert.Equal("1,234,567.50 Bs.", CultureConfiguration.funGet_Number(1234567.5D, enuCultureNumberFormat.Currency))
+
+        Dim objCulture As New Culture("<Culture><DecimalSeparator>,</DecimalSeparator><GroupSeparator>.</GroupSeparator><CurrencySymbol>EUR</CurrencySymbol><DateSeparator /></Culture>")
+        CultureConfiguration.CurrentCulture = objCulture
+        Assert.Equal("1.234.567,50 EUR", CultureConfiguration.funGet_Number(1234567.5D, enuCultureNumberFormat.Currency))
+        Assert.Null(objCulture.DateSeparator)
+    End Sub
+
+    <Fact>
     Public Sub DecimalNumberHonoursTheDigits()
         CultureConfiguration.CurrentCulture = New Bolivia()
         Assert.Equal("1,234,567.500", CultureConfiguration.funGet_Number(1234567.5D, enuCultureNumberFormat.DecimalNumber, 3))

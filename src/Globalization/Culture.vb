@@ -232,7 +232,25 @@ Namespace Globalization
         End Property
 #End Region
 
+        ''' <summary>
+        ''' Reads the XML that Utils.Common.funGet_XMLString writes for a culture: one element per
+        ''' property under the root, with String() lists separated by spaces. A missing or empty
+        ''' element leaves its field Nothing.
+        ''' </summary>
         Public Sub New(ByVal p_strXMLCultureConfiguration As String)
+            Dim _xmlDocument As New Xml.XmlDocument
+            _xmlDocument.LoadXml(p_strXMLCultureConfiguration)
+
+            For Each _propertyInfo As Reflection.PropertyInfo In Me.GetType.GetProperties
+                Dim _xmlNode As Xml.XmlElement = _xmlDocument.DocumentElement(_propertyInfo.Name)
+                If Not _xmlNode Is Nothing AndAlso _xmlNode.InnerText.Length > 0 Then
+                    If _propertyInfo.PropertyType Is GetType(String()) Then
+                        _propertyInfo.SetValue(Me, _xmlNode.InnerText.Split(" "c), Nothing)
+                    Else
+                        _propertyInfo.SetValue(Me, _xmlNode.InnerText, Nothing)
+                    End If
+                End If
+            Next
         End Sub
 
         Public Sub New()
