@@ -129,15 +129,17 @@ Public Class Mail
         v_isSmtpSsl = Utils.Config.funGet_Boolean(Utils.Config.enuSection.MailSettings, "SmtpSsl", False)
 
         v_objMailSender = New SmtpClient(v_strSmtpServer, v_intSmtpPort)
-        With v_objMailSender
-            .DeliveryMethod = SmtpDeliveryMethod.Network
-            ' This must come before Credentials. Setting UseDefaultCredentials resets the
-            ' client's credentials, so doing it afterwards would drop the configured user.
-            .UseDefaultCredentials = False
-            .Credentials = New System.Net.NetworkCredential(v_strSmtpAuthUser, v_strSmtpAuthPassword)
-            .EnableSsl = v_isSmtpSsl
-            ' Send is synchronous, and SMTP failures propagate to the caller unchanged.
-            .Send(v_objMailMessage)
-        End With
+        Using v_objMailSender
+            With v_objMailSender
+                .DeliveryMethod = SmtpDeliveryMethod.Network
+                ' This must come before Credentials. Setting UseDefaultCredentials resets the
+                ' client's credentials, so doing it afterwards would drop the configured user.
+                .UseDefaultCredentials = False
+                .Credentials = New System.Net.NetworkCredential(v_strSmtpAuthUser, v_strSmtpAuthPassword)
+                .EnableSsl = v_isSmtpSsl
+                ' Send is synchronous, and SMTP failures propagate to the caller unchanged.
+                .Send(v_objMailMessage)
+            End With
+        End Using
     End Sub
 End Class

@@ -12,6 +12,9 @@ Public Class CompressionTests
         Dim arrCompressed = Compression.funCompress(arrBuffer)
         Assert.True(arrCompressed.Length < arrBuffer.Length)
         Assert.Equal(arrBuffer, Compression.funDecompress(arrCompressed))
+        ' The key comes from App.config's CompressionKey.
+        Dim arrOpened = New AES(AES.KeySize.Bits256, "helper-tests-key").funDecrypt(arrCompressed)
+        Assert.Equal(arrBuffer.Length, BitConverter.ToInt32(arrOpened, 0))
     End Sub
 
     <Fact>

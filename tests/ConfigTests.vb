@@ -10,6 +10,17 @@ Public Class ConfigTests
         Assert.Equal(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Exports"), Config.funGet_Path(Config.enuSection.AppSettins, "ExportFolder"))
         Assert.Equal("errors.log", Config.funGet_String(Config.enuSection.UnhandledException, "LogFile"))
         Assert.Equal("localhost", Config.funGet_String(Config.enuSection.MailSettings, "SmtpServer"))
+
+        ' Another thread reading another section at the same time must not change these values.
+        Dim objMail = Threading.Tasks.Task.Run(Sub()
+                                                    For intCount = 1 To 100000
+                                                        Assert.Equal("localhost", Config.funGet_String(Config.enuSection.MailSettings, "SmtpServer"))
+                                                    Next
+                                                End Sub)
+        For intCount = 1 To 100000
+            Assert.Equal("errors.log", Config.funGet_String(Config.enuSection.UnhandledException, "LogFile"))
+        Next
+        objMail.Wait()
     End Sub
 
     <Fact>

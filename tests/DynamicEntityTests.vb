@@ -19,6 +19,18 @@ Public Class DynamicEntityTests
         Assert.Equal(GetType(String), objType.GetProperty("Name").PropertyType)
         Common.proSet_Value(objEntity, "Unit_Price", 9.5D)
         Assert.Equal(9.5D, Common.funGet_Value(objEntity, "Unit_Price"))
+
+        ' SQLite gives a computed column no base column name.
+        Using objConnection As New Mono.Data.Sqlite.SqliteConnection("Data Source=:memory:")
+            objConnection.Open()
+            Dim objCommand = objConnection.CreateCommand()
+            objCommand.CommandText = "CREATE TABLE Product(Id INTEGER, Price REAL)"
+            objCommand.ExecuteNonQuery()
+            objCommand.CommandText = "SELECT Id, Price * 2 AS Total FROM Product"
+            Using objReader = objCommand.ExecuteReader()
+                Assert.NotNull(Common.funGet_DynamicEntity(objReader, "Dyn", "Sale").GetType().GetProperty("Total"))
+            End Using
+        End Using
     End Sub
 
     <Fact>

@@ -88,15 +88,18 @@ Namespace Utils
       Dim _namespace As New CodeDom.CodeNamespace(p_strNameSpace)
       Dim _class As New CodeDom.CodeTypeDeclaration(p_strClassName)
       Dim _object As Object = Nothing
+      Dim _path As String = Nothing
+      Dim _streamWriter As StreamWriter = Nothing
 
       Try
         'generate class 
-        Dim _time As String = Now.Ticks.ToString
+        Dim _time As String = Now.Ticks.ToString & "_" & Guid.NewGuid.ToString("N")
         ' The Resources\Temp folder under the application base directory must already exist,
-        ' because FileStream does not create folders. Ticks give each call its own file name.
-        Dim _path As String = AppDomain.CurrentDomain.BaseDirectory & "\Resources\Temp\Classes_" & _time & ".vb"
+        ' because FileStream does not create folders. Ticks and a new Guid give each call its own
+        ' file name.
+        _path = AppDomain.CurrentDomain.BaseDirectory & "\Resources\Temp\Classes_" & _time & ".vb"
         'create a temp file
-        Dim _streamWriter As StreamWriter = New StreamWriter(New FileStream(_path, FileMode.Create))
+        _streamWriter = New StreamWriter(New FileStream(_path, FileMode.Create))
         Dim _cVBCodeProvider As New VBCodeProvider()
         _namespace.Types.Add(_class)
 
@@ -136,7 +139,8 @@ Namespace Utils
         ' Only the reader's schema is read, and no rows are consumed. Each column becomes a
         ' private field "_Name" and a public property "Name" of the column's DataType.
         For Each _dataRowSchema As DataRow In p_drReader.GetSchemaTable.Rows
-          _propertyName = _dataRowSchema("BaseColumnName")
+          ' A computed column has no base column name and keeps the name the reader gives it.
+          _propertyName = If(IsDBNull(_dataRowSchema("BaseColumnName")), _dataRowSchema("ColumnName"), _dataRowSchema("BaseColumnName"))
           ' A column "Unit Price" becomes property Unit_Price with field _Unit_Price.
           _propertyName = _propertyName.Replace(" ", "_") 'convert empty spaces to Underscore spaces '_'
           _dataType = _dataRowSchema("DataType") 'get cardinal dataType
@@ -173,6 +177,8 @@ Namespace Utils
         Try : System.IO.File.Delete(_path) : Catch ex As Exception : End Try
       Catch ex As Exception
         _object = Nothing
+        If _streamWriter IsNot Nothing Then _streamWriter.Dispose()
+        If File.Exists(_path) Then File.Delete(_path)
         Throw ex
       End Try
 
@@ -637,6 +643,10 @@ Namespace Utils
         _bolResults = True
       Catch ex As Exception
         Throw ex
+      Finally
+        If Not _streamReader Is Nothing Then
+          _streamReader.Dispose()
+        End If
       End Try
 
       Return _bolResults

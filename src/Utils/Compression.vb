@@ -8,6 +8,7 @@ Namespace Utils
     Public Class Compression
 
 #Region " Constants "
+        ' The key when the host program's appSettings hold no CompressionKey.
         Private Shared c_strPrivateKey As String = "CHANGE_ME_PRIVATE_KEY"
 
 #End Region
@@ -48,7 +49,7 @@ Namespace Utils
             Array.Copy(BitConverter.GetBytes(p_arrBuffer.Length), 0, arrFinalBuffer, 0, 4)
 
             'encrypt the content
-            EncryptedAES = New AES(AES.KeySize.Bits256, c_strPrivateKey)
+            EncryptedAES = New AES(AES.KeySize.Bits256, Config.funGet_String(Config.enuSection.AppSettins, "CompressionKey", c_strPrivateKey))
 
             'because the length of zipped content may vary, the encryption padding may change
             'the ContentLength
@@ -69,7 +70,7 @@ Namespace Utils
             Dim intOriginalLength As Integer
 
             'decrypt the content
-            Dim EncryptedAES As New AES(AES.KeySize.Bits256, c_strPrivateKey)
+            Dim EncryptedAES As New AES(AES.KeySize.Bits256, Config.funGet_String(Config.enuSection.AppSettins, "CompressionKey", c_strPrivateKey))
 
             p_arrBuffer = EncryptedAES.funDecrypt(p_arrBuffer)
 

@@ -24,7 +24,9 @@ Namespace Utils
         'Collection of pairs (key, Values)
         ' Also exists a name value list (similar to a Dictionary) that can store multiple types of keys
         ' the collection stores ALWAYS strings
-        Private Shared g_nvc As NameValueCollection
+        ' One per thread, so that a thread reading another section cannot replace it between
+        ' proLoad and the lookup.
+        <ThreadStatic> Private Shared g_nvc As NameValueCollection
 #End Region
 
 #Region " Methods "
@@ -38,6 +40,7 @@ Namespace Utils
                     Case enuSection.MailSettings : objSection = ConfigurationManager.GetSection(c_strMailSectionName)
                 End Select
             Catch ex As Exception
+                Throw
             End Try
 
             If (objSection Is Nothing) Then

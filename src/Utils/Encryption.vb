@@ -127,7 +127,7 @@ Namespace Utils
             Dim encstr As String
 
             Try
-                Key = ASCIIEncoding.UTF8.GetBytes(c_strKey.Substring(0, 8))
+                Key = ASCIIEncoding.UTF8.GetBytes(g_strKey.Substring(0, 8))
 
                 desencriptar = New DESCryptoServiceProvider()
                 des = Encoding.UTF8.GetBytes(str_pEncriptar)
@@ -137,7 +137,7 @@ Namespace Utils
                 cs.FlushFinalBlock()
                 encstr = Convert.ToBase64String(ms.ToArray())
             Catch ex As Exception
-                encstr = ""
+                Throw
             Finally
                 desencriptar = Nothing
                 ms = Nothing
@@ -158,7 +158,7 @@ Namespace Utils
             Dim desencstr As String
 
             Try
-                Key = ASCIIEncoding.UTF8.GetBytes(c_strKey.Substring(0, 8))
+                Key = ASCIIEncoding.UTF8.GetBytes(g_strKey.Substring(0, 8))
                 desencriptar = New DESCryptoServiceProvider()
                 des = Convert.FromBase64String(str_pDesEncriptar)
                 ms = New MemoryStream()
@@ -168,7 +168,7 @@ Namespace Utils
                 objEncoding = Encoding.UTF8
                 desencstr = objEncoding.GetString(ms.ToArray())
             Catch ex As Exception
-                desencstr = ""
+                Throw
             Finally
                 desencriptar = Nothing
                 ms = Nothing
