@@ -118,8 +118,8 @@ Namespace Utils
 #Region " Public Methods "
 
         Public Function funEncrypt(ByVal str_pEncriptar As String) As String
-            Dim desencriptar As DESCryptoServiceProvider
-            Dim des() As Byte
+            Dim objDES As DESCryptoServiceProvider
+            Dim arrData() As Byte
             Dim ms As MemoryStream
             Dim cs As CryptoStream
             Dim IV() As Byte = {69, 50, 165, 24, 103, 88, 172, 186}
@@ -127,19 +127,19 @@ Namespace Utils
             Dim encstr As String
 
             Try
-                Key = ASCIIEncoding.UTF8.GetBytes(g_strKey.Substring(0, 8))
+                Key = Encoding.UTF8.GetBytes(g_strKey.Substring(0, 8))
 
-                desencriptar = New DESCryptoServiceProvider()
-                des = Encoding.UTF8.GetBytes(str_pEncriptar)
+                objDES = New DESCryptoServiceProvider()
+                arrData = Encoding.UTF8.GetBytes(str_pEncriptar)
                 ms = New MemoryStream()
-                cs = New CryptoStream(ms, desencriptar.CreateEncryptor(Key, IV), CryptoStreamMode.Write)
-                cs.Write(des, 0, des.Length)
+                cs = New CryptoStream(ms, objDES.CreateEncryptor(Key, IV), CryptoStreamMode.Write)
+                cs.Write(arrData, 0, arrData.Length)
                 cs.FlushFinalBlock()
                 encstr = Convert.ToBase64String(ms.ToArray())
             Catch ex As Exception
                 Throw
             Finally
-                desencriptar = Nothing
+                objDES = Nothing
                 ms = Nothing
                 cs = Nothing
             End Try
@@ -148,29 +148,27 @@ Namespace Utils
         End Function
 
         Public Function funDecrypt(ByVal str_pDesEncriptar As String) As String
-            Dim desencriptar As DESCryptoServiceProvider
-            Dim des(str_pDesEncriptar.Length) As Byte
+            Dim objDES As DESCryptoServiceProvider
+            Dim arrData As Byte()
             Dim ms As MemoryStream
             Dim cs As CryptoStream
             Dim IV() As Byte = {69, 50, 165, 24, 103, 88, 172, 186}
             Dim Key() As Byte = {}
-            Dim objEncoding As Encoding
             Dim desencstr As String
 
             Try
-                Key = ASCIIEncoding.UTF8.GetBytes(g_strKey.Substring(0, 8))
-                desencriptar = New DESCryptoServiceProvider()
-                des = Convert.FromBase64String(str_pDesEncriptar)
+                Key = Encoding.UTF8.GetBytes(g_strKey.Substring(0, 8))
+                objDES = New DESCryptoServiceProvider()
+                arrData = Convert.FromBase64String(str_pDesEncriptar)
                 ms = New MemoryStream()
-                cs = New CryptoStream(ms, desencriptar.CreateDecryptor(Key, IV), CryptoStreamMode.Write)
-                cs.Write(des, 0, des.Length)
+                cs = New CryptoStream(ms, objDES.CreateDecryptor(Key, IV), CryptoStreamMode.Write)
+                cs.Write(arrData, 0, arrData.Length)
                 cs.FlushFinalBlock()
-                objEncoding = Encoding.UTF8
-                desencstr = objEncoding.GetString(ms.ToArray())
+                desencstr = Encoding.UTF8.GetString(ms.ToArray())
             Catch ex As Exception
                 Throw
             Finally
-                desencriptar = Nothing
+                objDES = Nothing
                 ms = Nothing
                 cs = Nothing
             End Try
