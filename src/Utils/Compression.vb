@@ -9,7 +9,7 @@ Namespace Utils
 
 #Region " Constants "
         ' The key when the host program's appSettings hold no CompressionKey.
-        Private Shared c_strPrivateKey As String = "CHANGE_ME_PRIVATE_KEY"
+        Private Const c_strPrivateKey As String = "CHANGE_ME_PRIVATE_KEY"
 
 #End Region
 
@@ -25,19 +25,16 @@ Namespace Utils
             Dim gzipStream As GZipStream
             Dim binaryFill As MemoryStream
             Dim arrBuffer, arrFinalBuffer As Byte()
-            Dim EncryptedAES As AES
+            Dim objAES As AES
 
             binaryFill = New MemoryStream()
             gzipStream = New GZipStream(binaryFill, CompressionMode.Compress, True)
 
             'compress
-            gzipStream.Write(p_arrBuffer, 0, (CInt(p_arrBuffer.Length)))
+            gzipStream.Write(p_arrBuffer, 0, p_arrBuffer.Length)
             gzipStream.Close()
 
             binaryFill.Position = 0
-
-            'create result
-            Dim compressedData As New MemoryStream()
 
             'copy Compressed Array
             ReDim arrBuffer(CInt(binaryFill.Length) - 1)
@@ -49,11 +46,11 @@ Namespace Utils
             Array.Copy(BitConverter.GetBytes(p_arrBuffer.Length), 0, arrFinalBuffer, 0, 4)
 
             'encrypt the content
-            EncryptedAES = New AES(AES.KeySize.Bits256, Config.funGet_String(Config.enuSection.AppSettins, "CompressionKey", c_strPrivateKey))
+            objAES = New AES(AES.KeySize.Bits256, Config.funGet_String(Config.enuSection.AppSettins, "CompressionKey", c_strPrivateKey))
 
             'because the length of zipped content may vary, the encryption padding may change
             'the ContentLength
-            arrFinalBuffer = EncryptedAES.funEncrypt(arrFinalBuffer)
+            arrFinalBuffer = objAES.funEncrypt(arrFinalBuffer)
 
             Return arrFinalBuffer
         End Function
@@ -70,15 +67,15 @@ Namespace Utils
             Dim intOriginalLength As Integer
 
             'decrypt the content
-            Dim EncryptedAES As New AES(AES.KeySize.Bits256, Config.funGet_String(Config.enuSection.AppSettins, "CompressionKey", c_strPrivateKey))
+            Dim objAES As New AES(AES.KeySize.Bits256, Config.funGet_String(Config.enuSection.AppSettins, "CompressionKey", c_strPrivateKey))
 
-            p_arrBuffer = EncryptedAES.funDecrypt(p_arrBuffer)
+            p_arrBuffer = objAES.funDecrypt(p_arrBuffer)
 
             'build the output
             binaryFill = New MemoryStream()
             intOriginalLength = BitConverter.ToInt32(p_arrBuffer, 0)
             binaryFill.Write(p_arrBuffer, 4, p_arrBuffer.Length - 4)
-            ReDim arrUncompressed((intOriginalLength - 1))
+            ReDim arrUncompressed(intOriginalLength - 1)
 
             binaryFill.Position = 0
             Dim zipStream = New GZipStream(binaryFill, CompressionMode.Decompress)
