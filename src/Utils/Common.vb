@@ -520,15 +520,15 @@ Namespace Utils
 
     Public Shared Function funGet_XMLString(Of T)(ByVal p_beEntity As T, Optional ByVal p_bolXMLDeclaration As Boolean = False) As String
       Dim _strResults As New System.Text.StringBuilder
-      Dim _strbSettings As New XmlWriterSettings()
-      _strbSettings.Indent = True
-      _strbSettings.NewLineOnAttributes = True
+      Dim _xmlSettings As New XmlWriterSettings()
+      _xmlSettings.Indent = True
+      _xmlSettings.NewLineOnAttributes = True
       ' Writing to a StringBuilder makes any declaration report encoding utf-16.
-      _strbSettings.OmitXmlDeclaration = Not p_bolXMLDeclaration
+      _xmlSettings.OmitXmlDeclaration = Not p_bolXMLDeclaration
       Dim _lstPropertyInfo As Reflection.PropertyInfo()
       Dim _type As Type = p_beEntity.GetType
 
-      Using _xmlTextWriter As XmlWriter = XmlWriter.Create(_strResults, _strbSettings)
+      Using _xmlTextWriter As XmlWriter = XmlWriter.Create(_strResults, _xmlSettings)
         _xmlTextWriter.WriteStartElement(_type.Name)
         _lstPropertyInfo = _type.GetProperties
         For Each _propertyInfo As PropertyInfo In _lstPropertyInfo
@@ -553,16 +553,16 @@ Namespace Utils
 
     Public Shared Function funGet_XMLString(Of T)(ByVal p_lstData As List(Of T), ByVal p_strRootName As String, Optional ByVal p_bolXMLDeclaration As Boolean = False) As String
       Dim _strResults As New System.Text.StringBuilder
-      Dim _strbSettings As New XmlWriterSettings()
-      _strbSettings.Indent = True
-      _strbSettings.NewLineOnAttributes = True
-      _strbSettings.OmitXmlDeclaration = Not p_bolXMLDeclaration
+      Dim _xmlSettings As New XmlWriterSettings()
+      _xmlSettings.Indent = True
+      _xmlSettings.NewLineOnAttributes = True
+      _xmlSettings.OmitXmlDeclaration = Not p_bolXMLDeclaration
       Dim _lstPropertyInfo As Reflection.PropertyInfo()
       Dim _type As Type
 
       ' A Nothing list returns an empty string. An empty list returns only the root element.
       If Not p_lstData Is Nothing Then
-        Using _xmlTextWriter As XmlWriter = XmlWriter.Create(_strResults, _strbSettings)
+        Using _xmlTextWriter As XmlWriter = XmlWriter.Create(_strResults, _xmlSettings)
           _xmlTextWriter.WriteStartElement(p_strRootName)
 
           If p_lstData.Count > 0 Then
@@ -632,20 +632,20 @@ Namespace Utils
 
     Public Shared Function funSave_TextFile(ByVal p_strData As String, ByVal p_strFileName As String) As Boolean
       Dim _bolResults As Boolean = False
-      Dim _streamReader As StreamWriter = Nothing
+      Dim _streamWriter As StreamWriter = Nothing
 
       Try
         ' Overwrites an existing file and writes UTF-8 without a byte order mark. The function
         ' either returns True or throws, and it never returns False.
-        _streamReader = New StreamWriter(p_strFileName)
-        _streamReader.Write(p_strData)
-        _streamReader.Close()
+        _streamWriter = New StreamWriter(p_strFileName)
+        _streamWriter.Write(p_strData)
+        _streamWriter.Close()
         _bolResults = True
       Catch ex As Exception
         Throw ex
       Finally
-        If Not _streamReader Is Nothing Then
-          _streamReader.Dispose()
+        If Not _streamWriter Is Nothing Then
+          _streamWriter.Dispose()
         End If
       End Try
 
@@ -679,7 +679,7 @@ Namespace Utils
     Public Shared Function funGet_StreamToByte(ByVal stream As System.IO.Stream) As Byte()
       Dim _intLeng As Integer = Convert.ToInt32(stream.Length)
       Dim _byte(_intLeng - 1) As Byte
-      stream.Read(_byte, 0, (_intLeng))
+      stream.Read(_byte, 0, _intLeng)
       stream.Close()
       Return _byte
     End Function
