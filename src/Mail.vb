@@ -76,7 +76,7 @@ Public Class Mail
         Dim v_arrBCC As String()
         Dim v_strBCC As String
 
-        Dim v_objObjAttachment As Attachment
+        Dim v_objAttachment As Attachment
 
         With v_objMailMessage
             If p_strFromDisplayName IsNot Nothing Then
@@ -114,8 +114,8 @@ Public Class Mail
             ' The attachments stay with the caller. Neither they nor the message are disposed
             ' here.
             If p_objAttachments IsNot Nothing Then
-                For Each v_objObjAttachment In p_objAttachments
-                    .Attachments.Add(v_objObjAttachment)
+                For Each v_objAttachment In p_objAttachments
+                    .Attachments.Add(v_objAttachment)
                 Next
             End If
         End With
