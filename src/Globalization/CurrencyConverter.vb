@@ -41,7 +41,7 @@ Namespace Globalization
         ''' </summary>
         Public Shared Function funGet_USD(ByVal p_Value As Decimal, _
                                           Optional ByVal p_bitDecimalDigits As Byte = 2) As String
-            Return CultureConfiguration.funGet_Number(CDec(g_decTipoCambio * p_Value), enuCultureNumberFormat.Currency, p_bitDecimalDigits, g_strUsdSymbol)
+            Return CultureConfiguration.funGet_Number(g_decTipoCambio * p_Value, enuCultureNumberFormat.Currency, p_bitDecimalDigits, g_strUsdSymbol)
         End Function
 
         ''' <summary>
